@@ -145,7 +145,7 @@ Public Class MainWindow
     ''' Builds the overview strip. Each channel is a 3-pixel-high row. Each pixel covers Scale
     ''' samples and is coloured low, high, or transition if the level changed inside it.
     ''' </summary>
-    Private Sub RedrawMinimap()
+    Friend Sub RedrawMinimap()
         Dim ChanStateC As Integer
         Dim ChanState As Integer
         Dim PosPx As Integer
@@ -207,7 +207,79 @@ Public Class MainWindow
 
     End Sub
 
-    Private Sub RedrawChan()
+    ''' <summary>
+    ''' Draws the wave view: the eight traces from sample DispPos at DispZoom pixels a sample, in
+    ''' the rows of RedrawChan, the markers, and the overview strip with the visible window on it.
+    ''' </summary>
+    Friend Sub RedrawTraces()
+        Dim ChanState As Integer
+        Dim PosX As Single
+        Dim RunX As Single
+        Dim PosY As Integer
+        Dim LevelY As Integer
+        Dim PosPx As Integer
+
+        ScrnBuffW = New Bitmap(PbWave.Width, PbWave.Height, Me.CreateGraphics())
+
+        g = Graphics.FromImage(ScrnBuffW)
+        pb = PbWave.CreateGraphics
+
+        Dim Pen As New Pen(GridColor)
+        Dim PenT As New Pen(TraceColor)
+        Dim PenMarker As New Pen(Color.Aqua)
+
+        ' Scale is the number of samples visible and Scale3 the samples per overview pixel, as
+        ' PbWave_MouseMove measures them.
+        Dim Scale As Single = PbWave.Width / DispZoom
+        Dim Scale3 As Single = DispEnd / PbWave.Width
+        Dim SampEnd As Integer = DispPos + Scale + 1
+        If SampEnd > DispEnd Then SampEnd = DispEnd
+
+        g.Clear(Color.Black)
+        g.SmoothingMode = Drawing2D.SmoothingMode.None
+
+        For Ch As Integer = 0 To 7
+            PosY = Ch * ChGridSize + DispOfset
+            g.DrawLine(Pen, 0, PosY, PbWave.Width, PosY)
+
+            If ColorTraces Then PenT.Color = Chan(Ch).Color Else PenT.Color = TraceColor
+
+            ' A level is drawn as one line up to the next edge: high 5 pixels below the row's top,
+            ' low 5 pixels above its bottom.
+            RunX = 0
+            ChanState = (TmpDat(DispPos) >> Ch) And 1
+            For i As Integer = DispPos To SampEnd
+                If i = SampEnd OrElse ((TmpDat(i) >> Ch) And 1) <> ChanState Then
+                    PosX = (i - DispPos) * DispZoom
+                    LevelY = PosY + ChGridSize - 5 - ChanState * (ChGridSize - 10)
+                    g.DrawLine(PenT, RunX, LevelY, PosX, LevelY)
+                    If i < SampEnd Then g.DrawLine(PenT, PosX, PosY + 5, PosX, PosY + ChGridSize - 5)
+                    ChanState = ChanState Xor 1
+                    RunX = PosX
+                End If
+            Next i
+        Next Ch
+        g.DrawLine(Pen, 0, 8 * ChGridSize + DispOfset, PbWave.Width, 8 * ChGridSize + DispOfset)
+
+        ' Markers as RedrawMinimap takes them: a line through the band and the rows, and the marker
+        ' image in the band above DispOfset where PbWave_MouseDown grabs it.
+        For i As Integer = 0 To 100
+            If Marker(i).Position > 0 And Marker(i).Position < DispEnd Then
+                PenMarker.Color = Marker(i).Color
+                PosPx = (Marker(i).Position - DispPos) * DispZoom
+                g.DrawLine(PenMarker, PosPx, 0, PosPx, 8 * ChGridSize + DispOfset)
+                g.DrawImage(ImgMarker, PosPx - ImgMarker.Width \ 2, DispOfset - ImgMarker.Height)
+            End If
+        Next i
+
+        g.DrawImage(Minimap, 0, DispMinimapPos)
+        g.DrawRectangle(New Pen(Color.White), DispPos / Scale3, DispMinimapPos, Scale / Scale3, DispMinimapSize - 1)
+
+        pb.DrawImage(ScrnBuffW, New Point(0, 0))
+
+    End Sub
+
+    Friend Sub RedrawChan()
 
         ScrnBuffC = New Bitmap(PbChan.Width, PbChan.Height, Me.CreateGraphics())
 

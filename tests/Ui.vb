@@ -1,0 +1,66 @@
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>
+''' Runs a test on a thread of its own, as the program's UI thread, so that it gets fresh default
+''' forms (My.Forms keeps one MainWindow and one Options a thread), and reaches MainWindow's
+''' private state by name.
+''' </summary>
+Module Ui
+    Sub OnUiThread(ByVal body As Action)
+        Dim failure As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    body()
+                                Catch ex As Exception
+                                    failure = ex
+                                Finally
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                        f.Dispose()
+                                    Next
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        t.Join()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    Function Win() As MainWindow
+        Return xlogic_a.My.MyProject.Forms.MainWindow
+    End Function
+
+    Function GetField(ByVal target As Object, ByVal name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(target)
+    End Function
+
+    Sub SetField(ByVal target As Object, ByVal name As String, ByVal value As Object)
+        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).SetValue(target, value)
+    End Sub
+
+    ''' <summary>Shows the default MainWindow and lets it load and paint.</summary>
+    Function ShowMain() As MainWindow
+        Win.Show()
+        Pump(100)
+        Return Win()
+    End Function
+
+    Sub Pump(ByVal ms As Integer)
+        Dim until As Date = Now.AddMilliseconds(ms)
+        Do
+            Application.DoEvents()
+            Thread.Sleep(5)
+        Loop While Now < until
+    End Sub
+
+    Sub SetMarker(ByVal w As MainWindow, ByVal i As Integer, ByVal position As Integer)
+        Dim markers As Array = GetField(w, "Marker")
+        Dim m As ValueType = markers.GetValue(i)
+        m.GetType().GetField("Position").SetValue(m, position)
+        markers.SetValue(m, i)
+    End Sub
+
+    Function Pixel(ByVal w As MainWindow, ByVal x As Integer, ByVal y As Integer) As Integer
+        Return CType(GetField(w, "ScrnBuffW"), Bitmap).GetPixel(x, y).ToArgb()
+    End Function
+End Module
