@@ -1,6 +1,9 @@
 Imports System.Reflection
 Imports System.Threading
 
+' The tests share the X display, the serial ports and the working directory: one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs a test on a thread of its own, as the program's UI thread, so that it gets fresh default
 ''' forms (My.Forms keeps one MainWindow and one Options a thread), and reaches MainWindow's
@@ -58,6 +61,14 @@ Module Ui
         Dim m As ValueType = markers.GetValue(i)
         m.GetType().GetField("Position").SetValue(m, position)
         markers.SetValue(m, i)
+    End Sub
+
+    ''' <summary>Pumps the UI until done() holds or the time is up.</summary>
+    Sub PumpUntil(ByVal done As Func(Of Boolean), ByVal ms As Integer)
+        Dim until As Date = Now.AddMilliseconds(ms)
+        Do While Not done() AndAlso Now < until
+            Pump(20)
+        Loop
     End Sub
 
     Function Pixel(ByVal w As MainWindow, ByVal x As Integer, ByVal y As Integer) As Integer
