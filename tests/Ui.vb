@@ -71,6 +71,31 @@ Module Ui
         Loop
     End Sub
 
+    ''' <summary>Raises an event of a control as Windows Forms does, through its On... method.</summary>
+    Sub Raise(ByVal target As Control, ByVal name As String, ByVal args As EventArgs)
+        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {args})
+    End Sub
+
+    Sub Mouse(ByVal target As Control, ByVal name As String, ByVal x As Integer, ByVal y As Integer, Optional ByVal delta As Integer = 0)
+        Raise(target, "OnMouse" & name, New MouseEventArgs(MouseButtons.Left, 1, x, y, delta))
+    End Sub
+
+    ''' <summary>Answers the next modal dialog, from a timer, with the button of that text.</summary>
+    Sub AnswerDialog(ByVal answer As String)
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 300}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   Dim found() As Control = f.Controls.Cast(Of Control).Where(Function(c) TypeOf c Is Button AndAlso c.Text = answer).ToArray()
+                                   If f.Modal AndAlso found.Length > 0 Then
+                                       t.Stop()
+                                       CType(found(0), Button).PerformClick()
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+    End Sub
+
     Function Pixel(ByVal w As MainWindow, ByVal x As Integer, ByVal y As Integer) As Integer
         Return CType(GetField(w, "ScrnBuffW"), Bitmap).GetPixel(x, y).ToArgb()
     End Function

@@ -468,8 +468,8 @@ Public Class MainWindow
             DispPos = DispPosTmp + ((ClickX - e.Location.X) / DispZoom)
             If DispPos < 0 Then DispPos = 0
             ' Scale is the number of samples visible. This keeps the right edge of the view within
-            ' the capture.
-            If DispPos > DispEnd - Scale Then DispPos = DispEnd - Scale
+            ' the capture, and a capture shorter than the view is shown from sample 0.
+            If DispPos > DispEnd - Scale Then DispPos = OverZero(DispEnd - Scale)
             RedrawTraces()
             PbWave.Cursor = Cursors.Hand
         End If
@@ -483,7 +483,7 @@ Public Class MainWindow
 
             DispPos = PosX * Scale3
 
-            If DispPos > DispEnd - Scale Then DispPos = DispEnd - Scale
+            If DispPos > DispEnd - Scale Then DispPos = OverZero(DispEnd - Scale)
             RedrawTraces()
             PbWave.Cursor = Cursors.Hand
         End If
