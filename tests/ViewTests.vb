@@ -4,6 +4,14 @@
 ''' </summary>
 Public Class ViewTests
 
+    ''' <summary>Shows MainWindow with the mouse over the wave view at x = 300.</summary>
+    Private Shared Function ShowWithCursorOnWave() As MainWindow
+        Dim w As MainWindow = ShowMain()
+        Raise(w.PbWave, "OnMouseEnter", EventArgs.Empty)
+        Mouse(w.PbWave, "Move", 300, 100)
+        Return w
+    End Function
+
     Private Shared Function Zoom(ByVal w As MainWindow, ByVal delta As Integer) As Single
         Mouse(w, "Wheel", 300, 100, delta)
         Return GetField(w, "DispZoom")
@@ -18,9 +26,7 @@ Public Class ViewTests
     <Fact>
     Public Sub WheelZoomsKeepingTheSampleUnderTheCursor()
         OnUiThread(Sub()
-                       Dim w As MainWindow = ShowMain()
-                       Raise(w.PbWave, "OnMouseEnter", EventArgs.Empty)
-                       Mouse(w.PbWave, "Move", 300, 100)
+                       Dim w As MainWindow = ShowWithCursorOnWave()
                        SetField(w, "DispPos", 100)
                        ' Sample 100 + 300/5 = 160 stays under x = 300: 110 + 300/6 = 160.
                        Assert.Equal(6.0F, Zoom(w, 120))
@@ -33,9 +39,7 @@ Public Class ViewTests
     <Fact>
     Public Sub ZoomStepsAndLimits()
         OnUiThread(Sub()
-                       Dim w As MainWindow = ShowMain()
-                       Raise(w.PbWave, "OnMouseEnter", EventArgs.Empty)
-                       Mouse(w.PbWave, "Move", 300, 100)
+                       Dim w As MainWindow = ShowWithCursorOnWave()
                        SetField(w, "DispZoom", 9.0F)
                        Assert.Equal({10.0F, 15.0F}, {Zoom(w, 120), Zoom(w, 120)})
                        SetField(w, "DispZoom", 95.0F)
