@@ -2,8 +2,8 @@
 ' input and output; socat puts it on a pseudo-terminal named COMn (see README.md). It answers what
 ' MainWindow sends: "P" gets "P"; "I" gets "I" and the identity text; "C" gets "C", then "D", the
 ' sample count as two bytes (low byte first), the samples and a closing "D". The samples are the
-' bytes of the file named on the command line, read at each capture, at most 4094 of them: a
-' pseudo-terminal holds 4095 unread bytes, and MainWindow waits for the samples and the closing "D".
+' bytes of the file named on the command line, read at each capture, at most 65535 of them, as many
+' as the count can give.
 ' The rate and size that MainWindow writes after "C" as digits are passed over.
 Imports System.IO
 
@@ -23,7 +23,7 @@ Module Device
                     reply.Write(ident, 0, ident.Length)
                 Case "C"c
                     Dim samples() As Byte = File.ReadAllBytes(args(0))
-                    Dim count As Integer = Math.Min(samples.Length, 4094)
+                    Dim count As Integer = Math.Min(samples.Length, 65535)
                     reply.WriteByte(AscW("C"c))
                     reply.WriteByte(AscW("D"c))
                     reply.WriteByte(count And 255)

@@ -65,6 +65,20 @@ Public Class DeviceTests
                                         Dim chanColor As Integer = Color.FromArgb(255, 190, 0).ToArgb()
                                         Assert.Equal({chanColor, chanColor}, {Pixel(w, 10, 75), Pixel(w, 30, 55)})
                                         Assert.Equal({"Capture", "True", "False"}, {w.Button2.Text, w.Button2.Enabled.ToString(), w.Button6.Visible.ToString()})
+
+                                        ' Reconnect while connected on COM1 finds it again.
+                                        w.Button1.PerformClick()
+                                        PumpUntil(Function() Not w.Timer1.Enabled, 5000)
+                                        Assert.Equal("Connected COM1" & vbCrLf & "Stand-in", w.Label1.Text)
+
+                                        ' The largest count: more samples than the port holds at once, and an overview
+                                        ' built to its last pixel, where every channel is low.
+                                        Dim full(65534) As Byte
+                                        File.WriteAllBytes("samples.bin", full)
+                                        w.Button2.PerformClick()
+                                        Assert.Equal(65535, GetField(w, "DispEnd"))
+                                        Assert.Equal(full, CType(GetField(w, "TmpDat"), Byte()).Take(65535).ToArray())
+                                        Assert.Equal(w.MapLColor.ToArgb(), CType(GetField(w, "Minimap"), Bitmap).GetPixel(w.PbWave.Width - 2, 21).ToArgb())
                                     End Sub)
     End Sub
 

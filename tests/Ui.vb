@@ -24,8 +24,9 @@ Module Ui
                                 End Try
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
         t.Start()
-        t.Join()
+        If Not t.Join(60000) Then Throw New TimeoutException("The UI thread did not finish in a minute.")
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 

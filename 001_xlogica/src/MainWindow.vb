@@ -150,6 +150,7 @@ Public Class MainWindow
         Dim ChanState As Integer
         Dim PosPx As Integer
 
+        If Minimap IsNot Nothing Then Minimap.Dispose()
         Minimap = New Bitmap(PbWave.Width, DispMinimapSize)
         g = Graphics.FromImage(Minimap)
 
@@ -168,7 +169,7 @@ Public Class MainWindow
             ' Each TmpDat byte is one sample, and bit Y holds channel Y.
             ChanState = (TmpDat(0) >> (Y And 7)) And 1
 
-            For PosX = 0 To PbWave.Width
+            For PosX = 0 To PbWave.Width - 1
 
                 For PosXC = 0 To Scale
                     ChanStateC = (TmpDat(PosXC + PosX * Scale) >> (Y And 7)) And 1
@@ -205,6 +206,9 @@ Public Class MainWindow
             End If
         Next i
 
+        g.Dispose()
+        PenM.Dispose()
+        PenMarker.Dispose()
     End Sub
 
     ''' <summary>
@@ -219,10 +223,13 @@ Public Class MainWindow
         Dim LevelY As Integer
         Dim PosPx As Integer
 
-        ScrnBuffW = New Bitmap(PbWave.Width, PbWave.Height, Me.CreateGraphics())
+        ' The timer redraws every second: the last buffer is released here, and this redraw's
+        ' drawing objects at the end.
+        If ScrnBuffW IsNot Nothing Then ScrnBuffW.Dispose()
+        pb = PbWave.CreateGraphics
+        ScrnBuffW = New Bitmap(PbWave.Width, PbWave.Height, pb)
 
         g = Graphics.FromImage(ScrnBuffW)
-        pb = PbWave.CreateGraphics
 
         Dim Pen As New Pen(GridColor)
         Dim PenT As New Pen(TraceColor)
@@ -273,24 +280,34 @@ Public Class MainWindow
         Next i
 
         g.DrawImage(Minimap, 0, DispMinimapPos)
-        g.DrawRectangle(New Pen(Color.White), DispPos / Scale3, DispMinimapPos, Scale / Scale3, DispMinimapSize - 1)
+        PenMarker.Color = Color.White
+        g.DrawRectangle(PenMarker, DispPos / Scale3, DispMinimapPos, Scale / Scale3, DispMinimapSize - 1)
 
         pb.DrawImage(ScrnBuffW, New Point(0, 0))
+        g.Dispose()
+        pb.Dispose()
+        Pen.Dispose()
+        PenT.Dispose()
+        PenMarker.Dispose()
 
     End Sub
 
     Friend Sub RedrawChan()
 
-        ScrnBuffC = New Bitmap(PbChan.Width, PbChan.Height, Me.CreateGraphics())
+        ' The timer redraws every second: the last buffer is released here, and this redraw's
+        ' drawing objects at the end.
+        If ScrnBuffC IsNot Nothing Then ScrnBuffC.Dispose()
+        pb = PbChan.CreateGraphics
+        ScrnBuffC = New Bitmap(PbChan.Width, PbChan.Height, pb)
 
         g = Graphics.FromImage(ScrnBuffC)
-        pb = PbChan.CreateGraphics
 
         Dim Pen As New Pen(GridColor)
         Dim PenT As New Pen(TraceColor)
 
         Dim font As New Font("Arial", 12)
         Dim brush As New SolidBrush(Color.White)
+        Dim BrushChan As New SolidBrush(ChanColor)
 
 
         Pen.Width = 1
@@ -303,17 +320,16 @@ Public Class MainWindow
             If ColorChann Then
                 ' Each colour component is darkened by ColorChanDarken and clamped at 0. For
                 ' example, (255,190,0) becomes (155,90,0).
-                g.FillRectangle(New SolidBrush(Color.FromArgb(OverZero(Chan(Ch).Color.R - ColorChanDarken), OverZero(Chan(Ch).Color.G - ColorChanDarken), OverZero(Chan(Ch).Color.B - ColorChanDarken))), 0, Ch * ChGridSize + DispOfset, PbChan.Width, ChGridSize)
-            Else
-                g.FillRectangle(New SolidBrush(ChanColor), 0, Ch * ChGridSize + DispOfset, PbChan.Width, ChGridSize)
+                BrushChan.Color = Color.FromArgb(OverZero(Chan(Ch).Color.R - ColorChanDarken), OverZero(Chan(Ch).Color.G - ColorChanDarken), OverZero(Chan(Ch).Color.B - ColorChanDarken))
             End If
+            g.FillRectangle(BrushChan, 0, Ch * ChGridSize + DispOfset, PbChan.Width, ChGridSize)
 
             g.DrawImage(ImgChanMask, 0, Ch * ChGridSize + DispOfset, 150, 30)
             g.DrawLine(Pen, 0, Ch * ChGridSize + DispOfset, PbChan.Width, Ch * ChGridSize + DispOfset)
             g.DrawString(Chan(Ch).Name, font, brush, 0, Ch * ChGridSize + DispOfset + 5)
 
-            ' Triger values 1 to 3 select an icon. The values -1 and 0 draw none.
-            If Chan(Ch).Triger > 0 And Chan(Ch).Triger < 4 Then
+            ' Triger values 0 to 3 select an icon. The value -1 draws none.
+            If Chan(Ch).Triger >= 0 And Chan(Ch).Triger < 4 Then
                 g.DrawImage(ImgTrig(Chan(Ch).Triger), 120, Ch * ChGridSize + DispOfset, 30, 30)
             End If
         Next Ch
@@ -321,6 +337,13 @@ Public Class MainWindow
 
 
         pb.DrawImage(ScrnBuffC, New Point(0, 0))
+        g.Dispose()
+        pb.Dispose()
+        Pen.Dispose()
+        PenT.Dispose()
+        font.Dispose()
+        brush.Dispose()
+        BrushChan.Dispose()
 
     End Sub
 
@@ -524,10 +547,9 @@ Public Class MainWindow
 
     Private Sub PbChan_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PbChan.MouseUp
         Dim ClickedChan As Integer
-        ' Rows are ChGridSize high, starting DispOfset below the top. Chan has slots 0 to 8, so
-        ' row 8 still indexes in range.
+        ' Rows are ChGridSize high, starting DispOfset below the top. Rows 0 to 7 are the channels.
         ClickedChan = (e.Y - DispOfset) \ ChGridSize
-        If ClickedChan < 0 Or ClickedChan > 8 Then Exit Sub
+        If ClickedChan < 0 Or ClickedChan > 7 Then Exit Sub
 
         ' Save the edits for the previous channel before the panel moves to the newly clicked one.
         If Panel1.Visible Then
@@ -622,6 +644,8 @@ Public Class MainWindow
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        ' The scan starts with no port open, so a device already connected on COM1 is probed again.
+        Com.Close()
         ConNum = 1
         ConSuc = False
         ConIdent = "None"
@@ -737,14 +761,23 @@ Public Class MainWindow
             DatSize = DatSize + (Com.ReadByte << 8)
         End If
 
-        ' The device sends the samples followed by one trailing "D", so wait until the data and
-        ' that closing byte are both buffered.
-        While (Com.BytesToRead < DatSize + 1)
-            Threading.Thread.Sleep(10)
+        ' The device sends the samples followed by one trailing "D". The samples are read as they
+        ' arrive, as the port may hold fewer bytes than the block, until they and that closing byte
+        ' are in; a second in which nothing arrives ends the wait as a communication error.
+        Dim DatRead As Integer
+        Dim DatIdle As Integer
+        While (DatRead < DatSize Or Com.BytesToRead < 1) And DatIdle < 100
+            If Com.BytesToRead > 0 Then
+                DatRead = DatRead + Com.Read(TmpDat, DatRead, DatSize - DatRead)
+                DatIdle = 0
+            Else
+                Threading.Thread.Sleep(10)
+                DatIdle = DatIdle + 1
+            End If
+            Application.DoEvents()
         End While
-        Com.Read(TmpDat, 0, DatSize)
 
-        If ChrW(Com.ReadChar) <> "D" Then
+        If DatIdle = 100 OrElse ChrW(Com.ReadChar) <> "D" Then
             MsgBox("Communication error!")
         Else
             DispEnd = DatSize
