@@ -159,7 +159,6 @@ Public Class MainWindow
 
         Dim PosX As Single
         Dim PosXC As Single
-        Dim PosY As Integer
         Dim PenM As New Pen(Color.Green)
         Dim PenMarker As New Pen(Color.Aqua)
 
@@ -167,12 +166,12 @@ Public Class MainWindow
 
         For Y As Integer = 0 To 7
             ' Each TmpDat byte is one sample, and bit Y holds channel Y.
-            ChanState = (TmpDat(0) >> (Y And 7)) And 1
+            ChanState = (TmpDat(0) >> Y) And 1
 
             For PosX = 0 To PbWave.Width - 1
 
                 For PosXC = 0 To Scale
-                    ChanStateC = (TmpDat(PosXC + PosX * Scale) >> (Y And 7)) And 1
+                    ChanStateC = (TmpDat(PosXC + PosX * Scale) >> Y) And 1
                     If ChanStateC <> ChanState Then
                         ChanState = 2
                         Exit For
@@ -196,7 +195,7 @@ Public Class MainWindow
             Next PosX
         Next Y
 
-        For i As Single = 0 To 100
+        For i As Integer = 0 To 100
             ' Only markers strictly inside the capture are drawn. A Position of 0 counts as
             ' unused.
             If Marker(i).Position > 0 And Marker(i).Position < DispEnd Then
@@ -366,9 +365,8 @@ Public Class MainWindow
 
     Private Sub Form1_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
         If MouseInPbWave Then
-            ' Delta is compared as a number. One forward notch (120 or more) zooms in, and
-            ' anything else zooms out.
-            If e.Delta.ToString >= 120 Then WaveZoomIn() Else WaveZoomOut()
+            ' One forward notch (120 or more) zooms in, and anything else zooms out.
+            If e.Delta >= 120 Then WaveZoomIn() Else WaveZoomOut()
         End If
     End Sub
 
@@ -430,9 +428,9 @@ Public Class MainWindow
         ClickX = e.X
         ClickY = e.Y
 
-        ' Vertical bands: the trace area between DispOfset and 300 pans, the overview strip
-        ' selects a position, and the band above DispOfset grabs markers.
-        If ClickY > DispOfset And ClickY < 300 Then
+        ' Vertical bands: the trace area between DispOfset and the overview strip pans, the overview
+        ' strip selects a position, and the band above DispOfset grabs markers.
+        If ClickY > DispOfset And ClickY < DispMinimapPos Then
             DispPosTmp = DispPos
             MouseDownWave = True
         ElseIf ClickY > DispMinimapPos And ClickY < DispMinimapPos + DispMinimapSize Then
@@ -472,7 +470,6 @@ Public Class MainWindow
 
     Private Sub PbWave_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PbWave.MouseMove
         Dim Scale As Single
-        Dim Scale2 As Single
         Dim Scale3 As Single
         Dim PosX As Integer
 
@@ -715,7 +712,6 @@ Public Class MainWindow
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim SampState As Integer
         Dim Ansr As Char
 
         ' Any run-time error from here on jumps to L1, which always puts the Capture button back
