@@ -1,5 +1,5 @@
 ''' <summary>
-''' The view and editing jobs through MainWindow's own event handlers: the wheel on the form, mouse
+''' Viewing and editing through MainWindow's own event handlers: the wheel on the form, mouse
 ''' events on PbWave and PbChan, the channel panel, and the Options dialog as MainWindow opens it.
 ''' </summary>
 Public Class ViewTests
